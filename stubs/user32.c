@@ -1,5 +1,5 @@
 /* Stand-in for Windows' user32, over the X display named by DISPLAY (libX11).
- * Holds only the calls that Module3.ClosePopUps makes: GetDesktopWindow, GetWindow,
+ * Holds only the calls that PopUpCloser.ClosePopUps makes: GetDesktopWindow, GetWindow,
  * GetWindowTextA and SendMessageA. Window handles are X window ids.
  * Build: gcc -shared -fPIC -o stubs/libuser32.so stubs/user32.c -lX11 */
 #include <string.h>

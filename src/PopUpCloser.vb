@@ -1,4 +1,4 @@
-Module Module3
+Module PopUpCloser
     '
     '   Module to close license borrowed dialog which appeared frequently in the computer lab
     '
